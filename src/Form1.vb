@@ -182,6 +182,9 @@ Public Class Form1
         Next i
 
         save_options()
+        ' The form was closed inside Load, where Mono's message loop misses the quit, so the
+        ' process ends here.
+        End
     End Sub
 
     Private Sub Form1_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
@@ -413,6 +416,7 @@ Public Class Form1
                         img = Bitmap.FromStream(hist_pi(g_curhpb).stream)
                         ' The second decode is the one shown. Both read from the same open stream.
                         temp_picbox.Image = Bitmap.FromStream(hist_pi(g_curhpb).stream)
+                        temp_picbox.Size = temp_picbox.Image.Size
                         If (Err.Number > 0) Then
                             Select Case (Err.Number)
                                 Case Else : write_outbox("pump: STATE_GOT_IMAGE: error " & Err.Number & ", " & Err.Description)
@@ -441,6 +445,7 @@ Public Class Form1
                             hist_ptr = g_curhpb
                             stats.accepts += 1
                             hist_pi(hist_ptr).pb.Image = temp_picbox.Image
+                            hist_pi(hist_ptr).pb.Size = temp_picbox.Size
                             hist_pi(hist_ptr).pb.Tag = tlist.Items(listptr).ToString & " ::: " & (temp_picbox.Width) & "x" & (temp_picbox.Height)
                             ' A picture that would not fit goes to 0. Otherwise Left is random in
                             ' [10, Width - picture width). For example, Width 1000 and a 300 wide
