@@ -1,0 +1,249 @@
+Imports System.Reflection
+Imports System.Text.RegularExpressions
+Imports System.Xml.Linq
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+Friend Module Helpers
+    Public ReadOnly Bin As String = AppDomain.CurrentDomain.BaseDirectory
+    Public ReadOnly Stubs As String = Path.GetFullPath(Path.Combine(Bin, "..", "..", "..", "..", "stubs"))
+
+    Public Function NewFolder() As String
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "spigot-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        Return folder
+    End Function
+
+    ''' <summary>Runs a command to its end and returns what it printed.</summary>
+    Public Function Run(ByVal command As String, ByVal arguments As String) As String
+        Dim info As New ProcessStartInfo(command, arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using p As Process = Process.Start(info)
+            Dim output As String = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Return output
+        End Using
+    End Function
+
+    Public Function Mono(ByVal exe As String, ByVal ParamArray args() As Object) As ProcessStartInfo
+        Dim quoted As String = String.Join(" ", args.Select(Function(a) """" & a.ToString() & """"))
+        Return New ProcessStartInfo("mono", """" & exe & """ " & quoted) With {.UseShellExecute = False}
+    End Function
+
+    Public Sub Wait(ByVal condition As Func(Of Boolean), ByVal what As String, Optional ByVal seconds As Integer = 40)
+        Dim until As Date = Now.AddSeconds(seconds)
+        Do Until condition()
+            If Now > until Then Throw New TimeoutException("waited " & seconds & " s for " & what)
+            Thread.Sleep(100)
+        Loop
+    End Sub
+
+    Public Function Proxy(ByVal web As Web) As String
+        Return "http://" & Net.IPAddress.Loopback.ToString() & ":" & web.Port
+    End Function
+
+    ''' <summary>The first window of that title, once it is there.</summary>
+    Public Function Window(ByVal title As String) As String
+        Dim found As String = ""
+        Wait(Function()
+                 found = Run("xdotool", "search --name ""^" & title & "$""").Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).FirstOrDefault()
+                 Return found IsNot Nothing
+             End Function, "window " & title)
+        Return found
+    End Function
+
+    Public Sub Xdotool(ByVal arguments As String)
+        Run("xdotool", arguments)
+    End Sub
+End Module
+
+''' <summary>The stand-in web (stubs/web) serving a folder of the test's own.</summary>
+Friend Class Web
+    Implements IDisposable
+    Public ReadOnly Folder As String = NewFolder()
+    Public ReadOnly Record As String = Folder & ".served"
+    Public ReadOnly Port As Integer
+    Private ReadOnly server As Process
+
+    Public Sub New()
+        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        probe.Start()
+        Port = CType(probe.LocalEndpoint, Net.IPEndPoint).Port
+        probe.Stop()
+        Dim info As ProcessStartInfo = Mono(Path.Combine(Bin, "web.exe"), Folder, Port, Record)
+        info.RedirectStandardOutput = True
+        server = Process.Start(info)
+        server.StandardOutput.ReadLine()
+    End Sub
+
+    Private Function FileFor(ByVal address As String) As String
+        Dim file As String = Path.Combine(Folder, address.Substring("http://".Length))
+        Directory.CreateDirectory(Path.GetDirectoryName(file))
+        Return file
+    End Function
+
+    Public Sub Put(ByVal address As String, ByVal text As String)
+        File.WriteAllText(FileFor(address), text)
+    End Sub
+
+    Public Sub Page(ByVal address As String, ByVal ParamArray links() As String)
+        Put(address, "<html><body>" & vbLf & String.Concat(links.Select(Function(l) "<img src=""" & l & """>" & vbLf)) & "</body></html>")
+    End Sub
+
+    Public Sub Picture(ByVal address As String, ByVal w As Integer, ByVal h As Integer, Optional ByVal color As String = "Teal")
+        Using b As New Bitmap(w, h)
+            Using g As Graphics = Graphics.FromImage(b)
+                g.Clear(Drawing.Color.FromName(color))
+            End Using
+            b.Save(FileFor(address), If(address.EndsWith(".gif"), Imaging.ImageFormat.Gif, Imaging.ImageFormat.Jpeg))
+        End Using
+    End Sub
+
+    Public Function Served() As String()
+        Return If(File.Exists(Record), File.ReadAllLines(Record), {})
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Not server.HasExited Then server.Kill()
+    End Sub
+End Class
+
+''' <summary>
+''' spigot.exe run as a user runs it: under Mono, with a HOME and temp folder of its own, the
+''' stand-in web through http_proxy, and stubs/ first on PATH.
+''' </summary>
+Friend Class Spigot
+    Implements IDisposable
+    Public Shared ReadOnly LogFile As String = Path.Combine(Bin, "spigot.log")
+    Public ReadOnly Home As String = NewFolder()
+    Public ReadOnly Temp As String = NewFolder()
+    Public ReadOnly Opened As String = Path.Combine(Temp, "opened.txt")
+    Public Process As Process
+
+    Public Function Start(ByVal web As Web, ByVal ParamArray args() As Object) As Spigot
+        If File.Exists(LogFile) Then File.Delete(LogFile)
+        Dim info As ProcessStartInfo = Mono(Path.Combine(Bin, "spigot.exe"), args)
+        info.EnvironmentVariables("HOME") = Home
+        info.EnvironmentVariables("TMPDIR") = Temp
+        info.EnvironmentVariables("MONO_IOMAP") = "all"
+        info.EnvironmentVariables("XDG_OPEN_LOG") = Opened
+        info.EnvironmentVariables("PATH") = Stubs & ":" & Environment.GetEnvironmentVariable("PATH")
+        If web IsNot Nothing Then info.EnvironmentVariables("http_proxy") = Proxy(web)
+        Process = Process.Start(info)
+        Return Me
+    End Function
+
+    Public Function Log() As String
+        If Not File.Exists(LogFile) Then Return ""
+        Using reader As New StreamReader(New FileStream(LogFile, FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
+            Return reader.ReadToEnd()
+        End Using
+    End Function
+
+    Public Function WaitLog(ByVal pattern As String, Optional ByVal seconds As Integer = 40) As Match
+        Dim found As Match = Nothing
+        Wait(Function()
+                 found = Regex.Match(Log(), pattern)
+                 Return found.Success
+             End Function, "log line " & pattern & vbLf & Log(), seconds)
+        Return found
+    End Function
+
+    Public Sub Key(ByVal name As String)
+        Xdotool("key --window " & Window("WebSpigot") & " " & name)
+    End Sub
+
+    Private Function Store(ByVal section As String) As String
+        Return Path.Combine(Home, ".mono", "registry", "CurrentUser", "software", "vb and vba program settings", "webspigot", section.ToLower(), "values.xml")
+    End Function
+
+    ''' <summary>A value of the settings store, as Mono keeps GetSetting's values; Nothing where absent.</summary>
+    Public Function Setting(ByVal section As String, ByVal name As String) As String
+        If Not File.Exists(Store(section)) Then Return Nothing
+        Dim value As XElement = XElement.Load(Store(section)).Elements("value").FirstOrDefault(Function(v) v.Attribute("name").Value = name)
+        Return value?.Value
+    End Function
+
+    Public Sub SetSetting(ByVal section As String, ByVal name As String, ByVal value As Object)
+        Dim file As String = Store(section)
+        Directory.CreateDirectory(Path.GetDirectoryName(file))
+        Dim values As XElement = If(IO.File.Exists(file), XElement.Load(file), New XElement("values"))
+        values.Add(New XElement("value", New XAttribute("name", name), New XAttribute("type", "string"), value.ToString()))
+        values.Save(file)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Process IsNot Nothing AndAlso Not Process.HasExited Then Process.Kill()
+    End Sub
+End Class
+
+''' <summary>
+''' The real Form1 run in this process as common.Main runs it, on a thread of its own, with the
+''' stand-in web as the proxy. Its Load runs pump, which returns only to end the process, so the
+''' thread is aborted when the test is done. Do runs a step on that thread, inside pump's DoEvents.
+''' </summary>
+Friend Class Running
+    Implements IDisposable
+    Private Const ANY As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
+    Public Form As Form1
+    Private ReadOnly ui As Thread
+
+    Public Sub New(ByVal web As Web)
+        Net.WebRequest.DefaultWebProxy = New Net.WebProxy(Proxy(web))
+        ui = New Thread(Sub()
+                            Try
+                                Form = New Form1()
+                                Application.Run(Form)
+                            Catch ex As ThreadAbortException
+                                Thread.ResetAbort()
+                                Form.Dispose()
+                            End Try
+                        End Sub)
+        ui.SetApartmentState(ApartmentState.STA)
+        ui.Start()
+        Wait(Function() Form IsNot Nothing AndAlso Form.IsHandleCreated, "Form1")
+        [Do](Sub() Return)
+    End Sub
+
+    Public Sub [Do](ByVal action As Action)
+        Form.Invoke(action)
+    End Sub
+
+    Public Function [Get](Of T)(ByVal f As Func(Of T)) As T
+        Return CType(Form.Invoke(f), T)
+    End Function
+
+    ''' <summary>A field or property of Form1, private ones included.</summary>
+    Public Function Member(ByVal name As String) As Object
+        Dim p As PropertyInfo = GetType(Form1).GetProperty(name, ANY)
+        Return If(p IsNot Nothing, p.GetValue(Form), GetType(Form1).GetField(name, ANY).GetValue(Form))
+    End Function
+
+    Public Function [Call](ByVal name As String, ByVal ParamArray args() As Object) As Object
+        Return GetType(Form1).GetMethod(name, ANY).Invoke(Form, args)
+    End Function
+
+    Public Function Item(ByVal name As String) As MenuItem
+        Return CType(Member(name), MenuItem)
+    End Function
+
+    ''' <summary>The picture box and temp file of each filled slot, in slot order.</summary>
+    Public Function Slots() As List(Of Tuple(Of PictureBox, String))
+        Return [Get](Function() CType(Member("hist_pi"), Array).Cast(Of Object)().
+            Where(Function(s) s.filename <> "").
+            Select(Function(s) Tuple.Create(CType(s.pb, PictureBox), CStr(s.filename))).ToList())
+    End Function
+
+    Public Function WaitShown(ByVal count As Integer) As List(Of Tuple(Of PictureBox, String))
+        Wait(Function() Slots().Count >= count, count & " pictures shown")
+        Return Slots()
+    End Function
+
+    Public Function Log() As String
+        Return [Get](Function() String.Join(vbLf, CType(Member("outDrop"), ListBox).Items.Cast(Of String)()))
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        ui.Abort()
+        ui.Join(10000)
+    End Sub
+End Class
