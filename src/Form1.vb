@@ -216,12 +216,13 @@ Public Class Form1
                     If g_histptr > UBound(hist_pi) Then g_histptr = 0
 
                     pb = hist_pi(g_histptr).pb
-                    ' A hidden slot resets g_histptr to 0, so cycling wraps instead of walking
-                    ' through empty slots.
+                    ' A hidden slot resets g_histptr to 0, so cycling wraps to the first picture
+                    ' instead of walking through empty slots.
                     If pb.Visible Then
                         pb.BringToFront()
                     Else
                         g_histptr = 0
+                        pb = hist_pi(g_histptr).pb
                         pb.BringToFront()
                     End If
                     pb = Nothing

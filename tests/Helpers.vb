@@ -54,6 +54,36 @@ Friend Module Helpers
     Public Sub Xdotool(ByVal arguments As String)
         Run("xdotool", arguments)
     End Sub
+
+    ''' <summary>Sends this process's addresses to stubs/xdg-open, recorded in a file of their own.</summary>
+    Public Sub Browser()
+        Dim path As String = Environment.GetEnvironmentVariable("PATH")
+        If Not path.StartsWith(Stubs) Then Environment.SetEnvironmentVariable("PATH", Stubs & ":" & path)
+        Environment.SetEnvironmentVariable("XDG_OPEN_LOG", IO.Path.Combine(NewFolder(), "opened.txt"))
+    End Sub
+
+    ''' <summary>The addresses opened since Browser, once there are that many.</summary>
+    Public Function Opened(ByVal count As Integer) As String()
+        Dim file As String = Environment.GetEnvironmentVariable("XDG_OPEN_LOG")
+        Wait(Function() IO.File.Exists(file) AndAlso IO.File.ReadAllLines(file).Length >= count, count & " opened addresses")
+        Return IO.File.ReadAllLines(file)
+    End Function
+
+    ''' <summary>A field or property of an object, private ones included.</summary>
+    Public Function Member(ByVal target As Object, ByVal name As String) As Object
+        Const ANY As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
+        Dim p As PropertyInfo = target.GetType().GetProperty(name, ANY)
+        Return If(p IsNot Nothing, p.GetValue(target), target.GetType().GetField(name, ANY).GetValue(target))
+    End Function
+
+    Public Function [Call](ByVal target As Object, ByVal name As String, ByVal ParamArray args() As Object) As Object
+        Return target.GetType().GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(target, args)
+    End Function
+
+    ''' <summary>A shared field of the program's Module common.</summary>
+    Public Function Common(ByVal name As String) As Object
+        Return GetType(Form1).Assembly.GetType("spigot.common").GetField(name).GetValue(Nothing)
+    End Function
 End Module
 
 ''' <summary>The stand-in web (stubs/web) serving a folder of the test's own.</summary>
@@ -183,12 +213,19 @@ End Class
 ''' </summary>
 Friend Class Running
     Implements IDisposable
-    Private Const ANY As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
     Public Form As Form1
     Private ReadOnly ui As Thread
 
-    Public Sub New(ByVal web As Web)
+    ''' <summary>Starts with an empty settings store, then what settings writes to it.</summary>
+    Public Sub New(ByVal web As Web, Optional ByVal settings As Action = Nothing)
+        Try
+            DeleteSetting("WebSpigot")
+        Catch ex As ArgumentException
+        End Try
+        settings?.Invoke()
+        Browser()
         Net.WebRequest.DefaultWebProxy = New Net.WebProxy(Proxy(web))
+        GetType(Form1).Assembly.GetType("spigot.common").GetField("args").SetValue(Nothing, New String() {})
         ui = New Thread(Sub()
                             Try
                                 Form = New Form1()
@@ -199,6 +236,7 @@ Friend Class Running
                             End Try
                         End Sub)
         ui.SetApartmentState(ApartmentState.STA)
+        ui.IsBackground = True
         ui.Start()
         Wait(Function() Form IsNot Nothing AndAlso Form.IsHandleCreated, "Form1")
         [Do](Sub() Return)
@@ -212,23 +250,23 @@ Friend Class Running
         Return CType(Form.Invoke(f), T)
     End Function
 
-    ''' <summary>A field or property of Form1, private ones included.</summary>
-    Public Function Member(ByVal name As String) As Object
-        Dim p As PropertyInfo = GetType(Form1).GetProperty(name, ANY)
-        Return If(p IsNot Nothing, p.GetValue(Form), GetType(Form1).GetField(name, ANY).GetValue(Form))
-    End Function
-
-    Public Function [Call](ByVal name As String, ByVal ParamArray args() As Object) As Object
-        Return GetType(Form1).GetMethod(name, ANY).Invoke(Form, args)
-    End Function
-
     Public Function Item(ByVal name As String) As MenuItem
-        Return CType(Member(name), MenuItem)
+        Return CType(Member(Form, name), MenuItem)
     End Function
+
+    ''' <summary>Clicks a menu item on the form's thread; later does not wait for it, as a dialog may open.</summary>
+    Public Sub Click(ByVal name As String, Optional ByVal later As Boolean = False)
+        Dim menu As MenuItem = Item(name)
+        If later Then
+            Form.BeginInvoke(New Action(AddressOf menu.PerformClick))
+        Else
+            [Do](AddressOf menu.PerformClick)
+        End If
+    End Sub
 
     ''' <summary>The picture box and temp file of each filled slot, in slot order.</summary>
     Public Function Slots() As List(Of Tuple(Of PictureBox, String))
-        Return [Get](Function() CType(Member("hist_pi"), Array).Cast(Of Object)().
+        Return [Get](Function() CType(Member(Form, "hist_pi"), Array).Cast(Of Object)().
             Where(Function(s) s.filename <> "").
             Select(Function(s) Tuple.Create(CType(s.pb, PictureBox), CStr(s.filename))).ToList())
     End Function
@@ -238,9 +276,22 @@ Friend Class Running
         Return Slots()
     End Function
 
-    Public Function Log() As String
-        Return [Get](Function() String.Join(vbLf, CType(Member("outDrop"), ListBox).Items.Cast(Of String)()))
+    ''' <summary>The picture box whose URL ends so.</summary>
+    Public Function Picture(ByVal ending As String) As PictureBox
+        Return Slots().First(Function(s) CStr(s.Item1.Tag).Split(" "c)(0).EndsWith(ending)).Item1
     End Function
+
+    Public Function Front(ByVal pb As PictureBox) As Integer
+        Return [Get](Function() Form.Controls.GetChildIndex(pb))
+    End Function
+
+    Public Function Log() As String
+        Return [Get](Function() String.Join(vbLf, CType(Member(Form, "outDrop"), ListBox).Items.Cast(Of String)()))
+    End Function
+
+    Public Sub WaitLog(ByVal text As String)
+        Wait(Function() Log().Contains(text), "log line " & text)
+    End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         ui.Abort()
