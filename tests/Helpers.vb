@@ -290,11 +290,14 @@ Friend Class Running
     End Function
 
     Public Sub WaitLog(ByVal text As String)
-        Wait(Function() Log().Contains(text), "log line " & text)
+        Wait(Function() Log().Contains(text), "log line " & text & vbLf & Log())
     End Sub
 
+    ''' <summary>pump's On Error Resume Next can swallow an abort, so it is asked again until the thread ends.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
-        ui.Abort()
-        ui.Join(10000)
+        Do While ui.IsAlive
+            ui.Abort()
+            ui.Join(200)
+        Loop
     End Sub
 End Class

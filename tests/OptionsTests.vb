@@ -1,0 +1,122 @@
+Public Class OptionsTests
+    Private Shared Function Checked(ByVal r As Running, ByVal group As String) As String()
+        Return r.Get(Function() r.Item(group).MenuItems.Cast(Of MenuItem)().Where(Function(m) m.Checked).Select(Function(m) m.Text).ToArray())
+    End Function
+
+    <Fact>
+    Public Sub SizeMenusCheckOneItemPerGroupAndRejectPicturesOutside()
+        Using web As New Web()
+            web.Page("http://pages.example/index.html", "small.gif", "big.gif")
+            web.Picture("http://pages.example/small.gif", 200, 150)
+            web.Picture("http://pages.example/big.gif", 700, 500)
+            Using r As New Running(web)
+                Assert.Equal({"100x100"}, Checked(r, "MenuItem7"))
+                r.Click("menu_minpic_320")
+                r.Click("menu_maxpic_640")
+                Assert.Equal({"320x240"}, Checked(r, "MenuItem7"))
+                Assert.Equal({"640x480"}, Checked(r, "MenuItem14"))
+                r.WaitLog("rejecting http://pages.example/small.gif (200x150)")
+                r.WaitLog("rejecting http://pages.example/big.gif (700x500)")
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EnableFiltersKeepsUrlsWithAFilterWordUnfetched()
+        Using web As New Web()
+            web.Page("http://pages.example/index.html", "fine.gif", "NoThanks.gif")
+            web.Picture("http://pages.example/fine.gif", 200, 150)
+            web.Picture("http://pages.example/NoThanks.gif", 200, 150)
+            Using r As New Running(web, Sub() SaveSetting("WebSpigot", "BadWords", "0", "nothanks"))
+                r.Click("pic_cmenu_enablefilts")
+                r.WaitLog("got http://pages.example/fine.gif")
+                Wait(Function() web.Served().Count(Function(a) a.EndsWith("index.html")) >= 3, "three visits")
+                Assert.DoesNotContain("http://pages.example/NoThanks.gif", web.Served())
+                r.Click("pic_cmenu_enablefilts")
+                Wait(Function() web.Served().Contains("http://pages.example/NoThanks.gif"), "the unfiltered fetch")
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FiltersDialogAddsDeletesAndSavesTheWordsFromZero()
+        Try
+            DeleteSetting("WebSpigot")
+        Catch ex As ArgumentException
+        End Try
+        For Each word As String In {"alpha", "beta", "gamma"}
+            SaveSetting("WebSpigot", "BadWords", CStr(Array.IndexOf({"alpha", "beta", "gamma"}, word)), word)
+        Next
+        Using dialog As New Filters()
+            dialog.Show()
+            Dim words As ListBox = CType(Member(dialog, "badwords"), ListBox)
+            Dim add As Action(Of String) = Sub(word)
+                                               CType(Member(dialog, "addbox"), TextBox).Text = word
+                                               CType(Member(dialog, "addbut"), Button).PerformClick()
+                                           End Sub
+            Dim del As Action(Of String) = Sub(word)
+                                               words.SelectedItem = word
+                                               CType(Member(dialog, "delbut"), Button).PerformClick()
+                                           End Sub
+            CType(Member(dialog, "enablefilts"), CheckBox).Checked = True
+            add("")
+            Assert.Equal(3, words.Items.Count)
+            add("delta")
+            del("alpha")
+            del("beta")
+            CType(Member(dialog, "okbut"), Button).PerformClick()
+        End Using
+        Assert.Equal({"delta", "gamma", ""}, {0, 1, 2}.Select(Function(i) GetSetting("WebSpigot", "BadWords", CStr(i), "")))
+    End Sub
+
+    <Fact>
+    Public Sub DebugModeShowsAndHidesTheLogLists()
+        Using web As New Web()
+            web.Page("http://pages.example/index.html")
+            Using r As New Running(web)
+                Dim lists As Func(Of Boolean()) = Function() r.Get(Function() {CType(Member(r.Form, "outDrop"), ListBox).Visible, CType(Member(r.Form, "bytesbox"), ListBox).Visible, r.Item("menu_debug").Checked})
+                Assert.Equal({False, False, False}, lists())
+                r.Click("menu_debug")
+                Assert.Equal({True, True, True}, lists())
+                r.Click("menu_debug")
+                Assert.Equal({False, False, False}, lists())
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>Options chosen from the menu of a running saver are saved on close and load at the next start.</summary>
+    <Fact>
+    Public Sub OptionsChosenInTheMenuComeBackAtTheNextStart()
+        Using web As New Web(), s As New Spigot()
+            web.Page("http://pages.example/index.html")
+            s.SetSetting("BadWords", "0", "kept")
+            s.Start(web)
+            s.WaitLog("started as")
+            Window("WebSpigot")
+            For Each clicks As String In {"340 357 450 357 600 414", "340 357 450 401", "340 357 450 445"}
+                Xdotool("mousemove 300 300 click 3")
+                Dim xy() As String = clicks.Split(" "c)
+                For i As Integer = 0 To xy.Length - 1 Step 2
+                    Thread.Sleep(400)
+                    Xdotool("mousemove " & xy(i) & " " & xy(i + 1) & " click 1")
+                Next
+                Thread.Sleep(400)
+            Next
+            s.Key("Escape")
+            Assert.True(s.Process.WaitForExit(10000))
+            Assert.Equal({"320", "240", "1024", "True", "1"}, {"MinPicWidth", "MinPicHeight", "MaxPicWidth", "EnableFilters", "DebugMode"}.Select(Function(n) s.Setting("Options", n)))
+
+            Using r As New Running(web, Sub()
+                                            For Each name As String In {"MinPicWidth", "MinPicHeight", "MaxPicWidth", "MaxPicHeight", "EnableFilters", "DebugMode"}
+                                                SaveSetting("WebSpigot", "Options", name, s.Setting("Options", name))
+                                            Next
+                                            SaveSetting("WebSpigot", "BadWords", "0", s.Setting("BadWords", "0"))
+                                        End Sub)
+                Assert.Equal({"320x240"}, Checked(r, "MenuItem7"))
+                Assert.Equal({"1024x768"}, Checked(r, "MenuItem14"))
+                Assert.True(r.Get(Function() r.Item("pic_cmenu_enablefilts").Checked AndAlso r.Item("menu_debug").Checked AndAlso CType(Member(r.Form, "outDrop"), ListBox).Visible))
+                Assert.Equal({"kept"}, r.Get(Function() CType(Common("bad_words"), ListBox).Items.Cast(Of String)().ToArray()))
+            End Using
+        End Using
+    End Sub
+End Class
