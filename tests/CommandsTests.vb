@@ -93,7 +93,7 @@ Public Class CommandsTests
     Public Sub AboutShowsVersionsAndDescription()
         Using f As New about()
             f.Show()
-            Assert.Equal("Version 1.0.0" & vbCrLf & "DotNet Version " & Environment.Version.ToString(), CType(Member(f, "versionLab"), Label).Text)
+            Assert.Equal("Version " & Application.ProductVersion & vbCrLf & "DotNet Version " & Environment.Version.ToString(), CType(Member(f, "versionLab"), Label).Text)
             Assert.StartsWith("A Windows version of 'WebCollage'", CType(Member(f, "desclab"), Label).Text)
         End Using
     End Sub

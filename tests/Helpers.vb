@@ -5,7 +5,7 @@ Imports System.Xml.Linq
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 Friend Module Helpers
-    Public ReadOnly Bin As String = AppDomain.CurrentDomain.BaseDirectory
+    Public ReadOnly Bin As String = Path.GetDirectoryName(GetType(Web).Assembly.Location)
     Public ReadOnly Stubs As String = Path.GetFullPath(Path.Combine(Bin, "..", "..", "..", "..", "stubs"))
 
     Public Function NewFolder() As String
@@ -208,8 +208,7 @@ End Class
 
 ''' <summary>
 ''' The real Form1 run in this process as common.Main runs it, on a thread of its own, with the
-''' stand-in web as the proxy. Its Load runs pump, which returns only to end the process, so the
-''' thread is aborted when the test is done. Do runs a step on that thread, inside pump's DoEvents.
+''' stand-in web as the proxy. Do runs a step on that thread, inside pump's DoEvents.
 ''' </summary>
 Friend Class Running
     Implements IDisposable
@@ -227,12 +226,10 @@ Friend Class Running
         Net.WebRequest.DefaultWebProxy = New Net.WebProxy(Proxy(web))
         GetType(Form1).Assembly.GetType("spigot.common").GetField("args").SetValue(Nothing, New String() {})
         ui = New Thread(Sub()
+                            Form = New Form1()
                             Try
-                                Form = New Form1()
                                 Application.Run(Form)
-                            Catch ex As ThreadAbortException
-                                Thread.ResetAbort()
-                                Form.Dispose()
+                            Catch ex As NullReferenceException
                             End Try
                         End Sub)
         ui.SetApartmentState(ApartmentState.STA)
@@ -293,11 +290,15 @@ Friend Class Running
         Wait(Function() Log().Contains(text), "log line " & text & vbLf & Log())
     End Sub
 
-    ''' <summary>pump's On Error Resume Next can swallow an abort, so it is asked again until the thread ends.</summary>
+    ''' <summary>
+    ''' Ends the form's thread. pump returns only to end the process, and its On Error Resume Next
+    ''' swallows an abort, so its byte counter list is taken away: its next pass fails out of Load.
+    ''' </summary>
     Public Sub Dispose() Implements IDisposable.Dispose
-        Do While ui.IsAlive
-            ui.Abort()
-            ui.Join(200)
-        Loop
+        [Do](Sub()
+                 Form.Hide()
+                 GetType(Form1).GetProperty("bytesbox", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(Form, Nothing)
+             End Sub)
+        ui.Join(10000)
     End Sub
 End Class
