@@ -292,10 +292,14 @@ Friend Class Running
 
     ''' <summary>
     ''' Ends the form's thread. pump returns only to end the process, and its On Error Resume Next
-    ''' swallows an abort, so its byte counter list is taken away: its next pass fails out of Load.
+    ''' swallows an abort, so dialogs are closed and its byte counter list is taken away: its next
+    ''' pass fails out of Load.
     ''' </summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         [Do](Sub()
+                 For Each dialog As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f IsNot Form).ToList()
+                     dialog.Close()
+                 Next
                  Form.Hide()
                  GetType(Form1).GetProperty("bytesbox", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(Form, Nothing)
              End Sub)

@@ -39,34 +39,44 @@ Public Class OptionsTests
     End Sub
 
     <Fact>
-    Public Sub FiltersDialogAddsDeletesAndSavesTheWordsFromZero()
-        Try
-            DeleteSetting("WebSpigot")
-        Catch ex As ArgumentException
-        End Try
-        For Each word As String In {"alpha", "beta", "gamma"}
-            SaveSetting("WebSpigot", "BadWords", CStr(Array.IndexOf({"alpha", "beta", "gamma"}, word)), word)
-        Next
-        Using dialog As New Filters()
-            dialog.Show()
-            Dim words As ListBox = CType(Member(dialog, "badwords"), ListBox)
-            Dim add As Action(Of String) = Sub(word)
-                                               CType(Member(dialog, "addbox"), TextBox).Text = word
-                                               CType(Member(dialog, "addbut"), Button).PerformClick()
-                                           End Sub
-            Dim del As Action(Of String) = Sub(word)
-                                               words.SelectedItem = word
-                                               CType(Member(dialog, "delbut"), Button).PerformClick()
-                                           End Sub
-            CType(Member(dialog, "enablefilts"), CheckBox).Checked = True
-            add("")
-            Assert.Equal(3, words.Items.Count)
-            add("delta")
-            del("alpha")
-            del("beta")
-            CType(Member(dialog, "okbut"), Button).PerformClick()
+    Public Sub EditFiltersSavesTheWordsFromZeroAndTheMainWindowReloadsThem()
+        Using web As New Web()
+            web.Page("http://pages.example/index.html")
+            Using r As New Running(web, Sub()
+                                            SaveSetting("WebSpigot", "BadWords", "0", "alpha")
+                                            SaveSetting("WebSpigot", "BadWords", "1", "beta")
+                                            SaveSetting("WebSpigot", "BadWords", "2", "gamma")
+                                        End Sub)
+                r.Click("pic_cmenu_editfilter", later:=True)
+                Dim dialog As Filters = Nothing
+                Wait(Function()
+                         dialog = r.Get(Function() Application.OpenForms.OfType(Of Filters)().FirstOrDefault())
+                         Return dialog IsNot Nothing
+                     End Function, "the Filters dialog")
+                Dim words As ListBox = CType(Member(dialog, "badwords"), ListBox)
+                Dim add As Action(Of String) = Sub(word)
+                                                   CType(Member(dialog, "addbox"), TextBox).Text = word
+                                                   CType(Member(dialog, "addbut"), Button).PerformClick()
+                                               End Sub
+                Dim del As Action(Of String) = Sub(word)
+                                                   words.SelectedItem = word
+                                                   CType(Member(dialog, "delbut"), Button).PerformClick()
+                                               End Sub
+                r.Do(Sub()
+                         CType(Member(dialog, "enablefilts"), CheckBox).Checked = True
+                         add("")
+                         Assert.Equal(3, words.Items.Count)
+                         add("delta")
+                         del("alpha")
+                         del("beta")
+                         dialog.BeginInvoke(New Action(AddressOf CType(Member(dialog, "okbut"), Button).PerformClick))
+                     End Sub)
+                Wait(Function() r.Get(Function() Application.OpenForms.OfType(Of Filters)().Count() = 0), "the dialog to close")
+                Assert.Equal({"delta", "gamma", ""}, {0, 1, 2}.Select(Function(i) GetSetting("WebSpigot", "BadWords", CStr(i), "")))
+                Assert.Equal({"delta", "gamma"}, r.Get(Function() CType(Common("bad_words"), ListBox).Items.Cast(Of String)().ToArray()))
+                Assert.True(r.Get(Function() r.Item("pic_cmenu_enablefilts").Checked))
+            End Using
         End Using
-        Assert.Equal({"delta", "gamma", ""}, {0, 1, 2}.Select(Function(i) GetSetting("WebSpigot", "BadWords", CStr(i), "")))
     End Sub
 
     <Fact>
