@@ -55,20 +55,6 @@ Friend Module Helpers
         Run("xdotool", arguments)
     End Sub
 
-    ''' <summary>Sends this process's addresses to stubs/xdg-open, recorded in a file of their own.</summary>
-    Public Sub Browser()
-        Dim path As String = Environment.GetEnvironmentVariable("PATH")
-        If Not path.StartsWith(Stubs) Then Environment.SetEnvironmentVariable("PATH", Stubs & ":" & path)
-        Environment.SetEnvironmentVariable("XDG_OPEN_LOG", IO.Path.Combine(NewFolder(), "opened.txt"))
-    End Sub
-
-    ''' <summary>The addresses opened since Browser, once there are that many.</summary>
-    Public Function Opened(ByVal count As Integer) As String()
-        Dim file As String = Environment.GetEnvironmentVariable("XDG_OPEN_LOG")
-        Wait(Function() IO.File.Exists(file) AndAlso IO.File.ReadAllLines(file).Length >= count, count & " opened addresses")
-        Return IO.File.ReadAllLines(file)
-    End Function
-
     ''' <summary>A field or property of an object, private ones included.</summary>
     Public Function Member(ByVal target As Object, ByVal name As String) As Object
         Const ANY As BindingFlags = BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.NonPublic
@@ -146,7 +132,6 @@ Friend Class Spigot
     Public Shared ReadOnly LogFile As String = Path.Combine(Bin, "spigot.log")
     Public ReadOnly Home As String = NewFolder()
     Public ReadOnly Temp As String = NewFolder()
-    Public ReadOnly Opened As String = Path.Combine(Temp, "opened.txt")
     Public Process As Process
 
     Public Function Start(ByVal web As Web, ByVal ParamArray args() As Object) As Spigot
@@ -155,7 +140,6 @@ Friend Class Spigot
         info.EnvironmentVariables("HOME") = Home
         info.EnvironmentVariables("TMPDIR") = Temp
         info.EnvironmentVariables("MONO_IOMAP") = "all"
-        info.EnvironmentVariables("XDG_OPEN_LOG") = Opened
         info.EnvironmentVariables("PATH") = Stubs & ":" & Environment.GetEnvironmentVariable("PATH")
         If web IsNot Nothing Then info.EnvironmentVariables("http_proxy") = Proxy(web)
         Process = Process.Start(info)
@@ -222,7 +206,6 @@ Friend Class Running
         Catch ex As ArgumentException
         End Try
         settings?.Invoke()
-        Browser()
         Net.WebRequest.DefaultWebProxy = New Net.WebProxy(Proxy(web))
         GetType(Form1).Assembly.GetType("spigot.common").GetField("args").SetValue(Nothing, New String() {})
         ui = New Thread(Sub()
