@@ -192,7 +192,8 @@ End Class
 
 ''' <summary>
 ''' The real Form1 run in this process as common.Main runs it, on a thread of its own, with the
-''' stand-in web as the proxy. Do runs a step on that thread, inside pump's DoEvents.
+''' stand-in web as the proxy. Do runs a step on that thread, inside pump's DoEvents. A second Form1
+''' in one runner gets no answers from the web, so each test that runs one gets a runner of its own.
 ''' </summary>
 Friend Class Running
     Implements IDisposable
