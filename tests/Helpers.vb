@@ -67,8 +67,8 @@ Friend Module Helpers
     End Function
 
     ''' <summary>A shared field of the program's Module common.</summary>
-    Public Function Common(ByVal name As String) As Object
-        Return GetType(Form1).Assembly.GetType("spigot.common").GetField(name).GetValue(Nothing)
+    Public Function Common(ByVal name As String) As Reflection.FieldInfo
+        Return GetType(Form1).Assembly.GetType("spigot.common").GetField(name)
     End Function
 End Module
 
@@ -208,7 +208,7 @@ Friend Class Running
         End Try
         settings?.Invoke()
         Net.WebRequest.DefaultWebProxy = New Net.WebProxy(Proxy(web))
-        GetType(Form1).Assembly.GetType("spigot.common").GetField("args").SetValue(Nothing, New String() {})
+        Common("args").SetValue(Nothing, New String() {})
         ui = New Thread(Sub()
                             Form = New Form1()
                             Try
@@ -264,6 +264,11 @@ Friend Class Running
 
     Public Function Front(ByVal pb As PictureBox) As Integer
         Return [Get](Function() Form.Controls.GetChildIndex(pb))
+    End Function
+
+    ''' <summary>The filter words the main window holds.</summary>
+    Public Function FilterWords() As String()
+        Return [Get](Function() CType(Common("bad_words").GetValue(Nothing), ListBox).Items.Cast(Of String)().ToArray())
     End Function
 
     Public Function Log() As String

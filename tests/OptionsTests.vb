@@ -73,7 +73,7 @@ Public Class OptionsTests
                      End Sub)
                 Wait(Function() r.Get(Function() Application.OpenForms.OfType(Of Filters)().Count() = 0), "the dialog to close")
                 Assert.Equal({"delta", "gamma", ""}, {0, 1, 2}.Select(Function(i) GetSetting("WebSpigot", "BadWords", CStr(i), "")))
-                Assert.Equal({"delta", "gamma"}, r.Get(Function() CType(Common("bad_words"), ListBox).Items.Cast(Of String)().ToArray()))
+                Assert.Equal({"delta", "gamma"}, r.FilterWords())
                 Assert.True(r.Get(Function() r.Item("pic_cmenu_enablefilts").Checked))
             End Using
         End Using
@@ -126,7 +126,7 @@ Public Class OptionsTests
                 Assert.Equal({"320x240"}, Checked(r, "MenuItem7"))
                 Assert.Equal({"1024x768"}, Checked(r, "MenuItem14"))
                 Assert.True(r.Get(Function() r.Item("pic_cmenu_enablefilts").Checked AndAlso r.Item("menu_debug").Checked AndAlso CType(Member(r.Form, "outDrop"), ListBox).Visible))
-                Assert.Equal({"kept"}, r.Get(Function() CType(Common("bad_words"), ListBox).Items.Cast(Of String)().ToArray()))
+                Assert.Equal({"kept"}, r.FilterWords())
             End Using
         End Using
     End Sub
