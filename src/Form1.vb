@@ -1123,6 +1123,7 @@ handle_err:
     Private Sub menu_about_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menu_about.Click
         Dim f As Form = New about()
         f.ShowDialog()
+        Me.Focus()
     End Sub
 
     Private Sub menu_debug_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles menu_debug.Click
@@ -1232,6 +1233,7 @@ handle_err:
         g_menu_up = False
         Dim f As Form = New Filters()
         f.ShowDialog()
+        Me.Focus()
         ' bad_words is reloaded from settings after the dialog closes.
         load_badwords()
         pic_cmenu_enablefilts.Checked = opts.use_filters
@@ -1279,9 +1281,11 @@ handle_err:
                 g_last_sfdir = .FileName.Substring(0, .FileName.LastIndexOf("\"))
             End If
         End With
+        Me.Focus()
 
         Exit Sub
 handle_err:
+        Me.Focus()
         write_outbox("saveas: error " & Err.Number & ", " & Err.Description)
     End Sub
 

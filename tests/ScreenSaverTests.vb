@@ -54,4 +54,24 @@ Public Class ScreenSaverTests
             Assert.Equal("0", s.Setting("Options", "DebugMode"))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub EscapeStillClosesAfterEditFiltersClosesWithOk()
+        Using web As New Web(), s As New Spigot()
+            web.Page("http://pages.example/index.html")
+            s.Start(web)
+            s.WaitLog("started as")
+            Window("WebSpigot")
+            Thread.Sleep(1500)
+            Xdotool("mousemove 300 300 click 3")
+            For Each xy As String In {"340 357", "450 419"}
+                Thread.Sleep(700)
+                Xdotool("mousemove " & xy & " click 1")
+            Next
+            Xdotool("mousemove --window " & Window("&OK") & " 5 5 click 1")
+            Wait(Function() Run("xdotool", "search --name ^Filters$") = "", "the Filters dialog to close")
+            s.Key("Escape")
+            Assert.True(s.Process.WaitForExit(10000))
+        End Using
+    End Sub
 End Class
