@@ -68,7 +68,9 @@ Public Class ScreenSaverTests
                 Thread.Sleep(700)
                 Xdotool("mousemove " & xy & " click 1")
             Next
-            Xdotool("mousemove --window " & Window("&OK") & " 5 5 click 1")
+            Dim ok As String = Window("&OK")
+            Thread.Sleep(700)
+            Xdotool("mousemove --window " & ok & " 5 5 click 1")
             Wait(Function() Run("xdotool", "search --name ^Filters$") = "", "the Filters dialog to close")
             s.Key("Escape")
             Assert.True(s.Process.WaitForExit(10000))
