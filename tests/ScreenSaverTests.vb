@@ -56,7 +56,7 @@ Public Class ScreenSaverTests
     End Sub
 
     <Fact>
-    Public Sub EscapeStillClosesAfterEditFiltersClosesWithOk()
+    Public Sub EscapeStillClosesAfterEditFiltersClosesWithEnter()
         Using web As New Web(), s As New Spigot()
             web.Page("http://pages.example/index.html")
             s.Start(web)
@@ -68,9 +68,10 @@ Public Class ScreenSaverTests
                 Thread.Sleep(700)
                 Xdotool("mousemove " & xy & " click 1")
             Next
-            Dim ok As String = Window("&OK")
+            Dim dialog As String = Window("Options")
             Thread.Sleep(700)
-            Xdotool("mousemove --window " & ok & " 5 5 click 1")
+            Xdotool("windowfocus " & dialog)
+            Xdotool("key --window " & dialog & " Return")
             Wait(Function() Run("xdotool", "search --name ^Filters$") = "", "the Filters dialog to close")
             s.Key("Escape")
             Assert.True(s.Process.WaitForExit(10000))
