@@ -166,6 +166,16 @@ Friend Class Spigot
         Xdotool("key --window " & Window("WebSpigot") & " " & name)
     End Sub
 
+    ''' <summary>Right-clicks the background, then clicks the menu items at these points ("X Y") in turn.</summary>
+    Public Sub Menu(ByVal ParamArray points() As String)
+        Xdotool("mousemove 300 300 click 3")
+        For Each xy As String In points
+            Thread.Sleep(700)
+            Xdotool("mousemove " & xy & " click 1")
+        Next
+        Thread.Sleep(700)
+    End Sub
+
     Private Function Store(ByVal section As String) As String
         Return Path.Combine(Home, ".mono", "registry", "CurrentUser", "software", "vb and vba program settings", "webspigot", section.ToLower(), "values.xml")
     End Function

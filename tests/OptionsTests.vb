@@ -104,15 +104,9 @@ Public Class OptionsTests
             s.WaitLog("started as")
             Window("WebSpigot")
             Thread.Sleep(1500)
-            For Each clicks As String In {"340 357 450 357 600 414", "340 357 450 401", "340 357 450 445"}
-                Xdotool("mousemove 300 300 click 3")
-                Dim xy() As String = clicks.Split(" "c)
-                For i As Integer = 0 To xy.Length - 1 Step 2
-                    Thread.Sleep(700)
-                    Xdotool("mousemove " & xy(i) & " " & xy(i + 1) & " click 1")
-                Next
-                Thread.Sleep(700)
-            Next
+            s.Menu("340 357", "450 357", "600 414")
+            s.Menu("340 357", "450 401")
+            s.Menu("340 357", "450 445")
             s.Key("Escape")
             Assert.True(s.Process.WaitForExit(10000))
             Assert.Equal({"320", "240", "1024", "True", "1"}, {"MinPicWidth", "MinPicHeight", "MaxPicWidth", "EnableFilters", "DebugMode"}.Select(Function(n) s.Setting("Options", n)))

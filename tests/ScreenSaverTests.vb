@@ -63,11 +63,7 @@ Public Class ScreenSaverTests
             s.WaitLog("started as")
             Window("WebSpigot")
             Thread.Sleep(1500)
-            Xdotool("mousemove 300 300 click 3")
-            For Each xy As String In {"340 357", "450 419"}
-                Thread.Sleep(700)
-                Xdotool("mousemove " & xy & " click 1")
-            Next
+            s.Menu("340 357", "450 419")
             Dim dialog As String = Window("Options")
             Thread.Sleep(700)
             Xdotool("windowfocus " & dialog)
