@@ -337,11 +337,14 @@ Public Class Form1
                         If Len(ms) > 0 Then
                             If Not ms.StartsWith("http://") Then
                                 If Len(curlocation) Then
-                                    ' The leading slash is dropped because curlocation already
-                                    ' ends in one. A root-relative path is therefore resolved
-                                    ' against the page's directory, not the host root.
-                                    If ms.StartsWith("/") Then ms = ms.Substring(1)
-                                    ms = curlocation & ms
+                                    ' A root-relative path is joined to the host root, any other
+                                    ' path to the page's directory. Both end in a slash, so the
+                                    ' leading slash is dropped.
+                                    If ms.StartsWith("/") Then
+                                        ms = curlocation.Substring(0, InStr(Len("http://") + 1, curlocation, "/")) & ms.Substring(1)
+                                    Else
+                                        ms = curlocation & ms
+                                    End If
                                 End If
                             End If
 
@@ -376,14 +379,15 @@ Public Class Form1
                             tries = tries + 1
                             tlist.Items.RemoveAt(listptr)
                         Else
-                            get_url(aimage)
-
                             g_tfn = Path.GetTempFileName()
                             g_starttime = Now()
                             write_outbox("get #" & (tries + 1) & _
                                 ": " & tlist.Items(listptr).ToString & _
                                 " -> " & g_tfn)
                             g_state = pump_states.STATE_WAIT_IMAGE
+                            ' The request starts once the temp file and state are set, so its
+                            ' first chunk goes to the file.
+                            get_url(aimage)
                         End If
                     End If
 
@@ -391,6 +395,7 @@ Public Class Form1
                     brite_logo()
                     ' 2 * 7500 / 1000 is a 15 second idle limit for image downloads.
                     If DateDiff(DateInterval.Second, g_starttime, Now()) >= (2 * CONNECT_TIMEOUT) / 1000 Then
+                        File.Delete(g_tfn)
                         g_state = pump_states.STATE_INIT
                     End If
 
@@ -415,17 +420,21 @@ Public Class Form1
 
                         On Error Resume Next
                         img = Bitmap.FromStream(hist_pi(g_curhpb).stream)
-                        ' The second decode is the one shown. Both read from the same open stream.
+                        ' The second decode is the one shown. The stream is rewound for it.
+                        hist_pi(g_curhpb).stream.Position = 0
                         temp_picbox.Image = Bitmap.FromStream(hist_pi(g_curhpb).stream)
                         temp_picbox.Size = temp_picbox.Image.Size
                         If (Err.Number > 0) Then
                             Select Case (Err.Number)
                                 Case Else : write_outbox("pump: STATE_GOT_IMAGE: error " & Err.Number & ", " & Err.Description)
+                                    hist_pi(g_curhpb).stream.Close()
+                                    File.Delete(g_tfn)
                                     g_state = pump_states.STATE_INIT
                             End Select
                         End If
                         On Error GoTo 0
                     Else
+                        File.Delete(g_tfn)
                         g_state = pump_states.STATE_INIT
                     End If
 
@@ -713,7 +722,7 @@ handle_err:
                         request_state.StreamDecode.GetChars _
                             (request_state.BufferRead, 0, read, tbuf, 0)
                     ' When the chunk ends in CR LF, its tail is logged in hex.
-                    If (request_state.BufferRead(read - 2) = &HD And request_state.BufferRead(read - 1) = &HA) Then
+                    If read >= 5 AndAlso (request_state.BufferRead(read - 2) = &HD And request_state.BufferRead(read - 1) = &HA) Then
                         Dim l As Integer = 5
                         Do Until l < 0
                             blah = blah & hexify(request_state.BufferRead(read - l)) & " "
@@ -760,6 +769,7 @@ handle_err:
 handle_err:
         write_outbox("response_callback: error " & Err.Number & ", " & Err.Description)
         g_state = pump_states.STATE_INIT
+        If Not resp_stream Is Nothing Then resp_stream.Close()
     End Sub
 
     'insert into upper scrolling dropdeck
@@ -865,6 +875,12 @@ handle_err:
 
     'write to the upper scrolling output deck, the logfile and out debug pipe
     Private Sub write_outbox(ByVal stg As String)
+        ' The web callbacks run on pool threads. Their lines are handed to the form's thread, so
+        ' the list and the log file are only touched there.
+        If Me.InvokeRequired Then
+            Me.BeginInvoke(New Action(Of String)(AddressOf write_outbox), stg)
+            Exit Sub
+        End If
         Dim ts As String = Format(Now(), "HH:mm:ss.f ")
         Dim ots As String = ""
         Dim pct As Long = 0
@@ -1275,8 +1291,9 @@ handle_err:
             .FileName = filename
 
             If (.ShowDialog() = DialogResult.OK) Then
-                ' The temp file is copied, so the picture's slot keeps its own file.
-                IO.File.Copy(hist_pi(g_histptr).filename, .FileName)
+                ' The temp file is copied, so the picture's slot keeps its own file. The dialog
+                ' has already asked before an existing file is replaced.
+                IO.File.Copy(hist_pi(g_histptr).filename, .FileName, True)
                 ' The folder is remembered for the next Save As.
                 g_last_sfdir = .FileName.Substring(0, .FileName.LastIndexOf("\"))
             End If

@@ -66,9 +66,12 @@ Module common
                                     Exit Sub
                                 End If '.config to .cfg
                             ' At or above the threshold a .cfg file is renamed back to .config,
-                            ' followed by the same restart and exit.
+                            ' replacing an existing .config, followed by the same restart and exit.
                             Case Is >= DOT_NET_REV_1_0_v3705
                                 If IO.File.Exists(Application.StartupPath & "\spigot.scr.cfg") Then 'default
+                                    If IO.File.Exists(Application.StartupPath & "\spigot.scr.config") Then
+                                        IO.File.Delete(Application.StartupPath & "\spigot.scr.config")
+                                    End If
                                     IO.File.Move(Application.StartupPath & "\spigot.scr.cfg", Application.StartupPath & "\spigot.scr.config")
                                     Dim rfrm As Form = New restart
                                     rfrm.ShowDialog()

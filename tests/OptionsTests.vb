@@ -82,12 +82,16 @@ Public Class OptionsTests
     <Fact>
     Public Sub DebugModeShowsAndHidesTheLogLists()
         Using web As New Web()
-            web.Page("http://pages.example/index.html")
+            web.Page("http://pages.example/index.html", "gone.gif")
+            ' As .NET does under a debugger: a list touched from a web callback's thread throws.
+            Control.CheckForIllegalCrossThreadCalls = True
             Using r As New Running(web)
                 Dim lists As Func(Of Boolean()) = Function() r.Get(Function() {CType(Member(r.Form, "outDrop"), ListBox).Visible, CType(Member(r.Form, "bytesbox"), ListBox).Visible, r.Item("menu_debug").Checked})
                 Assert.Equal({False, False, False}, lists())
                 r.Click("menu_debug")
                 Assert.Equal({True, True, True}, lists())
+                r.Do(Sub() CType(Member(r.Form, "outDrop"), ListBox).Items.Clear())
+                r.WaitLog("response_callback: error")
                 r.Click("menu_debug")
                 Assert.Equal({False, False, False}, lists())
             End Using

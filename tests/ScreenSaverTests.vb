@@ -13,7 +13,9 @@ Public Class ScreenSaverTests
             s.WaitLog("got http://pages\.example/g/a\.jpg \(320x240\)")
             s.WaitLog("got http://pics\.example/b\.gif \(200x150\)")
             s.WaitLog("rejecting http://pics\.example/ad\.gif \(468x60\)")
+            Dim fake As String = s.WaitLog("get #\d: http://pages\.example/g/fake\.jpg -> (\S+)").Groups(1).Value
             s.WaitLog("looks_like_image: or not, 64 bytes @ 0 \[ not\.a\.picture")
+            Wait(Function() Not File.Exists(fake), "the rejected download's temp file to be deleted", 5)
             Assert.Contains("http://pages.example/g/fake.jpg", web.Served())
             Assert.DoesNotContain(web.Served(), Function(a) a.Contains(";"))
         End Using
