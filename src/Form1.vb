@@ -55,7 +55,7 @@ Public Class Form1
     Private g_global_data As String
 
     Private g_global_location_hdr As String
-    Private g_state As Integer = 0
+    Private g_state As Integer = pump_states.STATE_INIT
     Private g_passes As Integer = 0
     Private g_starttime As Date
     Private g_histptr As Integer
@@ -208,8 +208,8 @@ Public Class Form1
         With e
             Select Case .KeyCode
                 ' Space and Escape close the form. KeyPreview lets the form see keys first.
-                Case 32, 27 : Me.Close()
-                Case 9 '"Tab"
+                Case Keys.Space, Keys.Escape : Me.Close()
+                Case Keys.Tab
                     Dim pb As PictureBox
 
                     g_histptr = g_histptr + 1
