@@ -776,8 +776,8 @@ handle_err:
     Private Sub setbytes(ByVal s As String)
         With bytesbox
             .Items.Insert(0, s)
-            ' SCREEN_PADDING doubles as the line count here, so the 10 newest lines are kept.
-            If .Items.Count > SCREEN_PADDING Then
+            ' The 10 newest lines are kept.
+            If .Items.Count > 10 Then
                 .Items.RemoveAt(.Items.Count - 1)
             End If
         End With 'bytesbox
@@ -809,7 +809,7 @@ handle_err:
         pic_cmenu_enablefilts.Checked = opts.use_filters
 
         opts.max_h = GetSetting("WebSpigot", "Options", "MaxPicHeight", 768)
-        opts.max_w = GetSetting("WebSpigot", "Options", "MaxPicWidth", BUFFER_SIZE)
+        opts.max_w = GetSetting("WebSpigot", "Options", "MaxPicWidth", 1024)
         ' The menu check is chosen by width alone. Any other width checks the 1024 item.
         Select Case (opts.max_w)
             Case 0 : set_pic_size("max", opts.max_w, opts.max_h, menu_maxpic_any)
@@ -1179,8 +1179,7 @@ handle_err:
     End Sub
 
     Private Sub menu_minpic_1024_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles menu_minpic_1024.Click
-        ' BUFFER_SIZE is 1024, which matches this item's width.
-        set_pic_size("min", BUFFER_SIZE, 768, sender)
+        set_pic_size("min", 1024, 768, sender)
     End Sub
 
     Private Sub menu_maxpic_any_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles menu_maxpic_any.Click
@@ -1196,8 +1195,7 @@ handle_err:
     End Sub
 
     Private Sub menu_maxpic_1024_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles menu_maxpic_1024.Click
-        ' BUFFER_SIZE is 1024, which matches this item's width.
-        set_pic_size("max", BUFFER_SIZE, 768, sender)
+        set_pic_size("max", 1024, 768, sender)
     End Sub
 
     Private Sub menu_maxpic_1600_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles menu_maxpic_1600.Click
@@ -1209,8 +1207,7 @@ handle_err:
     End Sub
 
     Private Sub menu_maxpic_1280_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles menu_maxpic_1280.Click
-        ' BUFFER_SIZE is 1024, which matches this item's height.
-        set_pic_size("max", 1280, BUFFER_SIZE, sender)
+        set_pic_size("max", 1280, 1024, sender)
     End Sub
 
     Private Sub pic_cmenu_hide_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pic_cmenu_hide.Click
