@@ -1094,9 +1094,8 @@ handle_err:
                 lp.X = e.X
                 lp.Y = e.Y
 
-                ' MenuItems(2) is the Picture submenu. It is disabled when the click is not on a
-                ' picture.
-                logo_menu.MenuItems(2).Enabled = False
+                ' The Picture submenu is disabled when the click is not on a picture.
+                menu_picmenu.Enabled = False
                 logo_menu.Show(Me, lp)
         End Select
     End Sub
@@ -1124,7 +1123,7 @@ handle_err:
                 lp.X = e.X + hist_pi(g_histptr).pb.Left
                 lp.Y = e.Y + hist_pi(g_histptr).pb.Top
 
-                logo_menu.MenuItems(2).Enabled = True
+                menu_picmenu.Enabled = True
                 logo_menu.Show(Me, lp)
             Case MouseButtons.Left
                 sender.bringtofront()
@@ -1348,7 +1347,7 @@ handle_err:
 
         pic_cmenu_enablefilts.Checked = opts.use_filters
 
-        With Me.menu_picmenu.MenuItems(0)
+        With pic_cmenu_saveas
             .Enabled = False
             .Text = "Save " & System.Web.HttpUtility.UrlDecode(surl)
             .Enabled = True
@@ -1357,7 +1356,7 @@ handle_err:
         stname = Len("http://")
         tl = tl.Substring(stname, tl.IndexOf("/", stname + 1) - stname)
 
-        With Me.menu_picmenu.MenuItems(9)
+        With pic_cmenu_filterhost
             .Enabled = False
             .Text = "Filter " & tl
             .Enabled = True
