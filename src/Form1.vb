@@ -534,8 +534,7 @@ Public Class Form1
         Dim request_state As RequestState = New RequestState
 
         request_state.Request = request
-        Dim asyncresult As IAsyncResult
-        asyncresult = request.BeginGetResponse(AddressOf response_callback, request_state)
+        request.BeginGetResponse(AddressOf response_callback, request_state)
 
         Exit Sub
 handle_err:
@@ -686,8 +685,7 @@ handle_err:
         g_global_location_hdr = response.Headers("location")
         Dim resp_stream As Stream = response.GetResponseStream()
         request_state.ResponseStream = resp_stream
-        Dim asyncRead As IAsyncResult = _
-            resp_stream.BeginRead(request_state.BufferRead, 0, BUFFER_SIZE, _
+        resp_stream.BeginRead(request_state.BufferRead, 0, BUFFER_SIZE, _
             AddressOf read_callback, request_state)
         Exit Sub
 
@@ -718,9 +716,8 @@ handle_err:
             g_starttime = Now()
             Select Case (g_state)
                 Case pump_states.STATE_WAIT_IMAGE
-                    Dim tlen As Integer = _
-                        request_state.StreamDecode.GetChars _
-                            (request_state.BufferRead, 0, read, tbuf, 0)
+                    request_state.StreamDecode.GetChars _
+                        (request_state.BufferRead, 0, read, tbuf, 0)
                     ' When the chunk ends in CR LF, its tail is logged in hex.
                     If read >= 5 AndAlso (request_state.BufferRead(read - 2) = &HD And request_state.BufferRead(read - 1) = &HA) Then
                         Dim l As Integer = 5
@@ -737,16 +734,13 @@ handle_err:
                     fs.Close()
                     fs = Nothing
                 Case Else
-                    Dim tlen As Integer = _
-                        request_state.StreamDecode.GetChars _
-                            (request_state.BufferRead, 0, read, tbuf, 0)
-                    Dim tstr As String = New String(tbuf, 0, tlen)
+                    request_state.StreamDecode.GetChars _
+                        (request_state.BufferRead, 0, read, tbuf, 0)
                     request_state.RequestData.Append _
                         (Encoding.ASCII.GetString(request_state.BufferRead, 0, read))
             End Select
-            Dim asyncRead As IAsyncResult = _
-                resp_stream.BeginRead(request_state.BufferRead, 0, BUFFER_SIZE, _
-                    AddressOf read_callback, request_state)
+            resp_stream.BeginRead(request_state.BufferRead, 0, BUFFER_SIZE, _
+                AddressOf read_callback, request_state)
         Else
             Select Case (g_state)
                 Case pump_states.STATE_WAIT_IMAGE
@@ -923,20 +917,19 @@ handle_err:
         On Error GoTo handle_err
         Dim i As Integer
         For i = 0 To UBound(hist_pi)
-            Dim cur As Integer = i
-            If (Not hist_pi(cur).pb Is Nothing) Then
-                hist_pi(cur).pb.Visible = False
-                If (Not hist_pi(cur).stream Is Nothing) Then
-                    hist_pi(cur).stream.Close()
+            If (Not hist_pi(i).pb Is Nothing) Then
+                hist_pi(i).pb.Visible = False
+                If (Not hist_pi(i).stream Is Nothing) Then
+                    hist_pi(i).stream.Close()
                 End If
 
-                If Len(hist_pi(cur).filename) Then
-                    File.Delete(hist_pi(cur).filename)
+                If Len(hist_pi(i).filename) Then
+                    File.Delete(hist_pi(i).filename)
                 End If
 
-                hist_pi(cur).filename = ""
+                hist_pi(i).filename = ""
                 ' A cleared slot shows the logo image until it is reused.
-                hist_pi(cur).pb.Image = logo.Image
+                hist_pi(i).pb.Image = logo.Image
             End If
             ' The sleep staggers the clearing, 50 ms per slot by default (25 from Clear Screen).
             Thread.Sleep(sleepint)
