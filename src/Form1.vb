@@ -440,11 +440,11 @@ Public Class Form1
 
                     If g_state = pump_states.STATE_GOT_IMAGE Then
                         temp_picbox.Refresh()
-                        Dim alreadyit As Integer = visited.FindStringExact(tlist.Items(listptr))
-                        If alreadyit >= 0 Then
+                        Dim visited_index As Integer = visited.FindStringExact(tlist.Items(listptr))
+                        If visited_index >= 0 Then
                             write_outbox("already visited " & tlist.Items(listptr))
                         End If
-                        If valid_size((temp_picbox.Height), (temp_picbox.Width)) And alreadyit < 0 Then
+                        If valid_size((temp_picbox.Height), (temp_picbox.Width)) And visited_index < 0 Then
                             visited.Items.Add((tlist.Items(listptr)).ToString)
                             ' Only the newest 1000 accepted URLs are remembered. The oldest is
                             ' dropped first.
@@ -700,7 +700,7 @@ handle_err:
     ''' temp file, otherwise they are collected as page text.
     ''' </summary>
     Private Sub read_callback(ByVal asyncresult As IAsyncResult)
-        Dim blah As String
+        Dim hex_tail As String
         Dim tbuf() As Char
         Dim t_extra_data As Integer = 0
         ReDim tbuf(BUFFER_SIZE)
@@ -722,10 +722,10 @@ handle_err:
                     If read >= 5 AndAlso (request_state.BufferRead(read - 2) = &HD And request_state.BufferRead(read - 1) = &HA) Then
                         Dim l As Integer = 5
                         Do Until l < 0
-                            blah = blah & hexify(request_state.BufferRead(read - l)) & " "
+                            hex_tail = hex_tail & hexify(request_state.BufferRead(read - l)) & " "
                             l = l - 1
                         Loop
-                        write_outbox("read_callback: hmm [" & blah & "]")
+                        write_outbox("read_callback: hmm [" & hex_tail & "]")
                     End If
                     ' The file is opened and closed for every chunk, so it holds only completed
                     ' writes between callbacks.
@@ -855,16 +855,16 @@ handle_err:
     ''' with no gaps.
     ''' </summary>
     Private Sub load_badwords()
-        Dim junk As String = ""
+        Dim word As String = ""
         Dim i As Integer = 0
 
         bad_words.Items.Clear()
 
         Do
-            junk = GetSetting("WebSpigot", "BadWords", i, "")
-            If Len(junk) Then bad_words.Items.Add(junk)
+            word = GetSetting("WebSpigot", "BadWords", i, "")
+            If Len(word) Then bad_words.Items.Add(word)
             i = i + 1
-        Loop Until Len(junk) <= 0
+        Loop Until Len(word) <= 0
     End Sub
 
     'write to the upper scrolling output deck, the logfile and out debug pipe

@@ -21,7 +21,7 @@ Module common
         ByVal cx As Integer, ByVal cy As Integer, ByVal wFlags As Integer) As Boolean
 
     Public Sub Main(ByVal CmdArgs() As String)
-        Dim [Catch] As String = ""
+        Dim first_arg As String = ""
 
         '#####################################################################
         ' Single Instance Check
@@ -88,16 +88,16 @@ Module common
         args = CmdArgs
         ' With no arguments the switch below falls to Case Else and the saver runs.
         If UBound(CmdArgs) >= 0 Then
-            [Catch] = CmdArgs(0).ToString
+            first_arg = CmdArgs(0).ToString
         End If
 
         ''#####################################################################
-        ' Handle commandline catches
+        ' Handle commandline switches
         ''#####################################################################
-        Dim stub As String = Left([Catch], 2)
+        Dim switch_code As String = Left(first_arg, 2)
         ' Only the first two characters are compared, so an argument such as "/c:1234" still
         ' matches.
-        Select Case stub
+        Select Case switch_code
             Case "/c" 'Config, aka options
                 MsgBox("There are no settings for this screensaver.", MsgBoxStyle.Information, "No Settings")
             ' Preview shows nothing, and the process exits at once.

@@ -12,7 +12,7 @@ Public Class Filters
         'Add any initialization after the InitializeComponent() call
     End Sub
 
-    Private Sub Options_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub Filters_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Call load_badwords()
         delbut.Enabled = False
         enablefilts.Checked = opts.use_filters
