@@ -444,19 +444,19 @@ Public Class Form1
                         If visited_index >= 0 Then
                             write_outbox("already visited " & tlist.Items(listptr))
                         End If
-                        If valid_size((temp_picbox.Height), (temp_picbox.Width)) And visited_index < 0 Then
-                            visited.Items.Add((tlist.Items(listptr)).ToString)
+                        If valid_size(temp_picbox.Height, temp_picbox.Width) And visited_index < 0 Then
+                            visited.Items.Add(tlist.Items(listptr).ToString)
                             ' Only the newest 1000 accepted URLs are remembered. The oldest is
                             ' dropped first.
                             If visited.Items.Count > 1000 Then
                                 visited.Items.RemoveAt(0)
                             End If
-                            write_outbox("got " & tlist.Items(listptr).ToString & " (" & (temp_picbox.Width) & "x" & (temp_picbox.Height) & ")")
+                            write_outbox("got " & tlist.Items(listptr).ToString & " (" & temp_picbox.Width & "x" & temp_picbox.Height & ")")
                             hist_ptr = g_curhpb
                             stats.accepts += 1
                             hist_pi(hist_ptr).pb.Image = temp_picbox.Image
                             hist_pi(hist_ptr).pb.Size = temp_picbox.Size
-                            hist_pi(hist_ptr).pb.Tag = tlist.Items(listptr).ToString & " ::: " & (temp_picbox.Width) & "x" & (temp_picbox.Height)
+                            hist_pi(hist_ptr).pb.Tag = tlist.Items(listptr).ToString & " ::: " & temp_picbox.Width & "x" & temp_picbox.Height
                             ' A picture that would not fit goes to 0. Otherwise Left is random in
                             ' [10, Width - picture width). For example, Width 1000 and a 300 wide
                             ' picture gives 10 to 699.
@@ -472,7 +472,7 @@ Public Class Form1
                             End If
                             hist_pi(hist_ptr).pb.BringToFront()
                             hist_pi(hist_ptr).pb.Visible = True
-                            If Len((g_tfn)) = 0 Then
+                            If Len(g_tfn) = 0 Then
                                 write_outbox("blank g_tfn?")
                             End If
                             hist_pi(hist_ptr).filename = g_tfn
@@ -488,7 +488,7 @@ Public Class Form1
                             hist_pi(g_curhpb).stream.Close()
                             File.Delete(g_tfn)
                             write_outbox("rejecting " & tlist.Items(listptr).ToString & " (" _
-                                & (temp_picbox.Width) & "x" & (temp_picbox.Height) & ")")
+                                & temp_picbox.Width & "x" & temp_picbox.Height & ")")
                             tries = tries + 1
                             tlist.Items.RemoveAt(listptr)
                             g_state = pump_states.STATE_GET_IMAGE
@@ -613,7 +613,7 @@ handle_err:
 
             For i = 0 To bad_words.Items.Count - 1
                 'case insensitive
-                If InStr(url.ToString, bad_words.Items(i).ToString, CompareMethod.Text) Then
+                If InStr(url, bad_words.Items(i).ToString, CompareMethod.Text) Then
                     valid = False
                 End If
             Next i

@@ -15,7 +15,7 @@ Public Class about
     Private Sub about_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' The runtime version is shown because Main decides which settings file name to keep from
         ' that same version.
-        versionLab.Text = "Version " & Application.ProductVersion.ToString & "" & vbCrLf & "DotNet Version " & System.Environment.Version.ToString
+        versionLab.Text = "Version " & Application.ProductVersion & vbCrLf & "DotNet Version " & System.Environment.Version.ToString
         desclab.Text = "A Windows version of 'WebCollage', a similar screen saver for X-Windows."
         desclab.Text &= vbCrLf & vbCrLf & "Developed by Alex Morgan"
         desclab.Text &= vbCrLf & vbCrLf & "info@webspigot.example"

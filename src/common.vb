@@ -88,7 +88,7 @@ Module common
         args = CmdArgs
         ' With no arguments the switch below falls to Case Else and the saver runs.
         If UBound(CmdArgs) >= 0 Then
-            first_arg = CmdArgs(0).ToString
+            first_arg = CmdArgs(0)
         End If
 
         ''#####################################################################
