@@ -401,7 +401,6 @@ Public Class Form1
 
                 Case pump_states.STATE_GOT_IMAGE
                     brite_logo()
-                    Dim hist_ptr As Integer
 
                     ' After slots 0 to MAX_PICS are filled (20 pictures), all of them are cleared
                     ' and a new pass starts at slot 0.
@@ -452,31 +451,30 @@ Public Class Form1
                                 visited.Items.RemoveAt(0)
                             End If
                             write_outbox("got " & tlist.Items(listptr).ToString & " (" & temp_picbox.Width & "x" & temp_picbox.Height & ")")
-                            hist_ptr = g_curhpb
                             stats.accepts += 1
-                            hist_pi(hist_ptr).pb.Image = temp_picbox.Image
-                            hist_pi(hist_ptr).pb.Size = temp_picbox.Size
-                            hist_pi(hist_ptr).pb.Tag = tlist.Items(listptr).ToString & " ::: " & temp_picbox.Width & "x" & temp_picbox.Height
+                            hist_pi(g_curhpb).pb.Image = temp_picbox.Image
+                            hist_pi(g_curhpb).pb.Size = temp_picbox.Size
+                            hist_pi(g_curhpb).pb.Tag = tlist.Items(listptr).ToString & " ::: " & temp_picbox.Width & "x" & temp_picbox.Height
                             ' A picture that would not fit goes to 0. Otherwise Left is random in
                             ' [10, Width - picture width). For example, Width 1000 and a 300 wide
                             ' picture gives 10 to 699.
-                            If (hist_pi(hist_ptr).pb.Width + SCREEN_PADDING) >= Me.Width Then
-                                hist_pi(hist_ptr).pb.Left = 0
+                            If (hist_pi(g_curhpb).pb.Width + SCREEN_PADDING) >= Me.Width Then
+                                hist_pi(g_curhpb).pb.Left = 0
                             Else
-                                hist_pi(hist_ptr).pb.Left = rando.Next(SCREEN_PADDING, Me.Width - hist_pi(hist_ptr).pb.Width)
+                                hist_pi(g_curhpb).pb.Left = rando.Next(SCREEN_PADDING, Me.Width - hist_pi(g_curhpb).pb.Width)
                             End If
-                            If (hist_pi(hist_ptr).pb.Height + SCREEN_PADDING) >= Me.Height Then
-                                hist_pi(hist_ptr).pb.Top = 0
+                            If (hist_pi(g_curhpb).pb.Height + SCREEN_PADDING) >= Me.Height Then
+                                hist_pi(g_curhpb).pb.Top = 0
                             Else
-                                hist_pi(hist_ptr).pb.Top = rando.Next(SCREEN_PADDING, Me.Height - hist_pi(hist_ptr).pb.Height)
+                                hist_pi(g_curhpb).pb.Top = rando.Next(SCREEN_PADDING, Me.Height - hist_pi(g_curhpb).pb.Height)
                             End If
-                            hist_pi(hist_ptr).pb.BringToFront()
-                            hist_pi(hist_ptr).pb.Visible = True
+                            hist_pi(g_curhpb).pb.BringToFront()
+                            hist_pi(g_curhpb).pb.Visible = True
                             If Len(g_tfn) = 0 Then
                                 write_outbox("blank g_tfn?")
                             End If
-                            hist_pi(hist_ptr).filename = g_tfn
-                            hist_pi(hist_ptr).pb.Visible = True
+                            hist_pi(g_curhpb).filename = g_tfn
+                            hist_pi(g_curhpb).pb.Visible = True
                             g_tfn = ""
 
                             g_curhpb = g_curhpb + 1
