@@ -236,7 +236,7 @@ Public Class Form1
         Dim tlist As New ListBox
 
         Dim listptr As Integer = 0
-        Dim curip As Integer = 0
+        Dim site_roll As Integer = 0
         Dim tries As Integer = 0
         Dim start_url As String = ""
 
@@ -264,11 +264,11 @@ Public Class Form1
                     g_bytesread = 0
 
                     '72% of hits, 18% of hits, 10% of hits
-                    curip = rando.Next(1, 100)
-                    If curip <= 72 Then
+                    site_roll = rando.Next(1, 100)
+                    If site_roll <= 72 Then
                         g_start_tag = "A"
                         start_url = AV_URL
-                    ElseIf curip <= 90 Then
+                    ElseIf site_roll <= 90 Then
                         g_start_tag = "Y"
                         start_url = YA_URL
                     Else
