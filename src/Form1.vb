@@ -700,7 +700,6 @@ handle_err:
     Private Sub read_callback(ByVal asyncresult As IAsyncResult)
         Dim hex_tail As String
         Dim tbuf() As Char
-        Dim t_extra_data As Integer = 0
         ReDim tbuf(BUFFER_SIZE)
         Dim fs As FileStream
 

@@ -35,11 +35,10 @@ Module common
         '#####################################################################
 
         Const DOT_NET_REV_1_0_v3705 As Integer = 2032
-        Dim mv, mvi, rv, bv As Integer
+        Dim mv, mvi, rv As Integer
         mv = System.Environment.Version.Major
         mvi = System.Environment.Version.Minor
         rv = System.Environment.Version.Revision
-        bv = System.Environment.Version.Build
 
         '###############################################
         '     Version Upgrade bits from this point on
